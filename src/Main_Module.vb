@@ -11,33 +11,38 @@ Module Main_Module
                     Case "displayhost"
                         displayhost(False)
                     Case "add"
-                        ' A missing args(1) or args(2) throws here. This Catch also takes any
-                        ' exception raised inside add_to_host and reports it as missing
-                        ' parameters.
+                        ' A missing args(1) or args(2) throws here and is reported as missing
+                        ' parameters; any other exception from add_to_host is shown as it is.
                         Try
                             add_to_host(args(1), args(2), "127.0.0.1")
-                        Catch ex As Exception
+                        Catch ex As IndexOutOfRangeException
                             Console.WriteLine("One or more missing parameters. Example: shfw.exe add [IP Address]  [DNS name]." + vbNewLine)
+                        Catch ex As Exception
+                            Console.Write("Error: " + ex.Message + vbNewLine)
                         End Try
                     Case "deletehost"
                         deletehost()
                     Case "restorehost"
                         restorehost()
                     Case "backuphost"
-                        ' If the destination is missing or the backup fails, nothing is printed,
-                        ' because this Catch is empty.
+                        ' A missing destination is reported as a missing parameter; if the
+                        ' backup fails, its exception is shown.
                         Try
                             backuphost(args(1))
+                        Catch ex As IndexOutOfRangeException
+                            Console.Write("Missing parameter: Backup destination not specified." + vbNewLine + "Example: shfw.exe backuphost [destination]" + vbNewLine)
                         Catch ex As Exception
-
+                            Console.Write("Error: " + ex.Message + vbNewLine)
                         End Try
                     Case "restore"
-                        ' Any exception from restorehost_file, not only a missing location,
-                        ' produces the message below.
+                        ' A missing location produces the first message below; any other
+                        ' exception from restorehost_file is shown as it is.
                         Try
                             restorehost_file(args(1))
-                        Catch ex As Exception
+                        Catch ex As IndexOutOfRangeException
                             Console.Write("Missing parameter: Backup host location not specified." + vbNewLine + "Example: shfw.exe restore [location]" + vbNewLine)
+                        Catch ex As Exception
+                            Console.Write("Error: " + ex.Message + vbNewLine)
                         End Try
                     ' Keep this text in step with the copy in the outer Catch.
                     Case "help", "h"

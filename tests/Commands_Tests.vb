@@ -70,6 +70,8 @@ Public Class Commands_Tests
         IO.File.WriteAllText(backup, "old")
         Assert.Contains(backup, shfw("backuphost", backup))
         Assert.Equal(IO.File.ReadAllText(hosts), IO.File.ReadAllText(backup))
+        Assert.Contains("Error:", shfw("backuphost", IO.Path.Combine(root, "missing", "backup")))
+        Assert.Contains("Missing parameter: Backup destination", shfw("backuphost"))
     End Sub
 
     <Fact>
@@ -86,7 +88,8 @@ Public Class Commands_Tests
         Assert.Contains("Commands:", shfw())
         Assert.Contains("Invalid or unrecognized argument(s):""nosuch""", shfw("nosuch"))
         Assert.Contains("One or more missing parameters", shfw("add", "10.0.0.3"))
-        Assert.Contains("Missing parameter: Backup host location", shfw("restore", IO.Path.Combine(root, "missing")))
+        Assert.Contains("Missing parameter: Backup host location", shfw("restore"))
+        Assert.Contains(IO.Path.Combine(root, "missing"), shfw("restore", IO.Path.Combine(root, "missing")))
         Assert.Equal(before, IO.File.ReadAllText(hosts))
         IO.File.Delete(hosts)
         Assert.Contains("Commands:", shfw("displayhost"))
