@@ -7,7 +7,7 @@ Module Main_Module
             Try
                 ' ToLower makes commands case-insensitive. With no arguments, args(0) throws
                 ' IndexOutOfRangeException, which the outer Catch turns into the help text.
-                Select Case CStr(args(0).ToLower())
+                Select Case args(0).ToLower()
                     Case "displayhost"
                         displayhost(False)
                     Case "add"
