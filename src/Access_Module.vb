@@ -1,9 +1,9 @@
 Module Access_Module
     ''' <summary>
-    ''' Returns Object rather than Boolean because no As clause is given. Under UAC, an unelevated
+    ''' True when the current user is an administrator. Under UAC, an unelevated
     ''' token reports False.
     ''' </summary>
-    Function IsUserAdministrator()
+    Function IsUserAdministrator() As Boolean
         Dim identity As Security.Principal.WindowsIdentity = Security.Principal.WindowsIdentity.GetCurrent
         Dim principal As New Security.Principal.WindowsPrincipal(identity)
         Dim result As Boolean
